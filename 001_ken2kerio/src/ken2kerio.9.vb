@@ -115,4 +115,113 @@ MadeabreakNieMehrDieseScheis:
     End Sub
 
 
+    ''' <summary>
+    ''' Writes the domains of dtDomain, the public folder switch and, when CheckBox234 is ticked, the
+    ''' SMTP relay into the target's mailserver.cfg at the place CfgFilePlace picks. The previous
+    ''' file is kept as a numbered backup, every other line of it stays as it was.
+    ''' </summary>
+    Private Sub SaveKerioCfg()
+        Dim strFile As String
+        Dim Zeilen As New List(Of String)
+        Dim Zeile As String
+        Dim Start As Integer
+        Dim Ende As Integer
+        Dim row As Object
+
+        Try
+            strFile = CfgFilePlace("\mailserver.cfg")
+            If File.Exists(strFile) Then
+                FileOpen(2, strFile, OpenMode.Input)
+                Do While Not EOF(2)
+                    Zeilen.Add(LineInput(2))
+                Loop
+                FileClose(2)
+            Else
+                Zeilen.Add("<?xml version=""1.0"" encoding=""utf-8""?>")
+                Zeilen.Add("<config>")
+                Zeilen.Add("</config>")
+            End If
+
+            ' Every domain gets a row of the Domain table, unless one stands there already.
+            For Each row In dtDomain.Rows
+                Zeile = "<variable name=""Domain"">" & Text2UTF8(row(0)) & "</variable>"
+                Ende = CfgSection(Zeilen, "Domain", Start)
+                If Not Zeilen.GetRange(Start, Ende - Start).Exists(Function(z) InStr(LCase(z), LCase(Zeile)) <> 0) Then
+                    Zeilen.Insert(Ende, "    <listitem>")
+                    Zeilen.Insert(Ende + 1, "      " & Zeile)
+                    Zeilen.Insert(Ende + 2, "    </listitem>")
+                End If
+            Next
+
+            ' "0" is one public folder for all domains, "1" one per domain.
+            If GlobalPublic Then
+                SetCfgVariable(Zeilen, "Misc", "PublicFoldersPerDomain", "0")
+            Else
+                SetCfgVariable(Zeilen, "Misc", "PublicFoldersPerDomain", "1")
+            End If
+
+            If CheckBox234.Checked And dtSMTPRelay.Rows.Count > 0 Then
+                row = dtSMTPRelay.Rows(0)
+                SetCfgVariable(Zeilen, "SMTPRelay", "Server", Text2UTF8(row(0)))
+                SetCfgVariable(Zeilen, "SMTPRelay", "Port", Text2UTF8(row(1)))
+                SetCfgVariable(Zeilen, "SMTPRelay", "Username", Text2UTF8(row(2)))
+            End If
+
+            BackupFile(strFile)
+            FileOpen(2, strFile, OpenMode.Output)
+            For Each Zeile In Zeilen
+                PrintLine(2, Zeile)
+            Next
+            FileClose(2)
+        Catch ex As Exception
+            RichTextBox501.Text = RichTextBox501.Text & "Fehler beim Speichern der Kerio Konfiguration. Zugriffsrechte?" & vbLf
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Returns the index of the line that closes the table or list Section, with Start at its opening
+    ''' line. A missing section is added as a table before "&lt;/config&gt;".
+    ''' </summary>
+    Private Function CfgSection(ByVal Zeilen As List(Of String), ByVal Section As String, ByRef Start As Integer) As Integer
+        Dim i As Integer
+        Dim EndTag As String = ""
+
+        Start = -1
+        For i = 0 To Zeilen.Count - 1
+            If Start < 0 Then
+                If Trim(Zeilen(i)) = "<table name=" & Chr(34) & Section & Chr(34) & ">" Then
+                    Start = i
+                    EndTag = "</table>"
+                ElseIf Trim(Zeilen(i)) = "<list name=" & Chr(34) & Section & Chr(34) & ">" Then
+                    Start = i
+                    EndTag = "</list>"
+                End If
+            ElseIf Trim(Zeilen(i)) = EndTag Then
+                Return i
+            End If
+        Next
+
+        Start = Zeilen.FindLastIndex(Function(z) Trim(z) = "</config>")
+        If Start < 0 Then Start = Zeilen.Count
+        Zeilen.Insert(Start, "  <table name=" & Chr(34) & Section & Chr(34) & ">")
+        Zeilen.Insert(Start + 1, "  </table>")
+        Return Start + 1
+    End Function
+
+    ' Replaces the value of Key in Section, or adds the variable at the end of the section.
+    Private Sub SetCfgVariable(ByVal Zeilen As List(Of String), ByVal Section As String, ByVal Key As String, ByVal Wert As String)
+        Dim Variable As String = "<variable name=" & Chr(34) & Key & Chr(34) & ">"
+        Dim Start As Integer
+        Dim Ende As Integer = CfgSection(Zeilen, Section, Start)
+        Dim i As Integer
+
+        For i = Start + 1 To Ende - 1
+            If InStr(Zeilen(i), Variable) <> 0 Then
+                Zeilen(i) = Mid(Zeilen(i), 1, InStr(Zeilen(i), Variable) - 1) & Variable & Wert & "</variable>"
+                Exit Sub
+            End If
+        Next
+        Zeilen.Insert(Ende, "    " & Variable & Wert & "</variable>")
+    End Sub
+
 End Class
