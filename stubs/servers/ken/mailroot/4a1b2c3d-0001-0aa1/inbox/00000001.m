@@ -1,0 +1,6 @@
+From: kunde@example.org
+To: anna@firma.example
+Subject: Anfrage
+Date: Mon, 4 Jan 2010 10:00:00 +0100
+
+Guten Tag.
