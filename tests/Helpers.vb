@@ -20,30 +20,56 @@ Public Module Helpers
         Return folder
     End Function
 
-    ''' <summary>Runs body in a new empty working folder and returns the folder.</summary>
-    Public Function OnUiThread(body As Action(Of String)) As String
-        Dim work As String = Path.Combine(Scratch, Guid.NewGuid().ToString("N"))
-        Dim failure As Exception = Nothing
-        Directory.CreateDirectory(work)
+    ' One thread runs every test's forms, as the program runs them on one: Mono's
+    ' WindowsFormsSynchronizationContext posts to the thread that first used it.
+    Private ReadOnly Jobs As New Concurrent.BlockingCollection(Of Action)
+    Private ReadOnly UiThread As Thread = StartUiThread()
+
+    Private Function StartUiThread() As Thread
         Dim t As New Thread(Sub()
-                                Dim old As String = Environment.CurrentDirectory
-                                Environment.CurrentDirectory = work
-                                Try
-                                    body(work)
-                                Catch ex As Exception
-                                    failure = ex
-                                Finally
-                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                        f.Dispose()
-                                    Next
-                                    Environment.CurrentDirectory = old
-                                End Try
+                                For Each job As Action In Jobs.GetConsumingEnumerable()
+                                    job()
+                                Next
                             End Sub)
         t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
         t.Start()
-        t.Join()
+        Return t
+    End Function
+
+    ''' <summary>
+    ''' Runs body on the forms' thread in a new empty working folder and returns the folder; the
+    ''' forms it opened are closed afterwards, so the next start makes new default instances.
+    ''' </summary>
+    Public Function OnUiThread(body As Action(Of String)) As String
+        Dim folder As String = Path.Combine(Scratch, Guid.NewGuid().ToString("N"))
+        Dim failure As Exception = Nothing
+        Dim done As New ManualResetEventSlim()
+        Directory.CreateDirectory(folder)
+        Jobs.Add(Sub()
+                     Dim old As String = Environment.CurrentDirectory
+                     Environment.CurrentDirectory = folder
+                     ' What the programs write beside themselves (log, cfg) is left from no earlier test.
+                     For Each beside As String In {"log", "cfg"}
+                         If Directory.Exists(Path.Combine(Application.StartupPath, beside)) Then Directory.Delete(Path.Combine(Application.StartupPath, beside), True)
+                     Next
+                     Try
+                         body(folder)
+                     Catch ex As Exception
+                         failure = ex
+                     Finally
+                         Global.ken2kerio.My.MyProject.Forms.License.Dispose()
+                         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                             f.Dispose()
+                         Next
+                         Application.DoEvents()
+                         Environment.CurrentDirectory = old
+                         done.Set()
+                     End Try
+                 End Sub)
+        done.Wait()
         If failure IsNot Nothing Then Throw New Exception(failure.ToString(), failure)
-        Return work
+        Return folder
     End Function
 
     ''' <summary>Sets up the stand-in installations in work\servers and returns that folder.</summary>

@@ -139,7 +139,7 @@ Partial Public Class ken2kerio
             bgwScan.ReportProgress(0, Mid(oDir, Len(DvRoot) + 10))
 
             For Each diar1 In di.GetDirectories()
-                ScanDir(diar1.FullName)
+                ScanDir(oDir & "\" & diar1.Name)
             Next
         End If
         ' Only the names of immediate subfolders are collected here, with no recursion.
@@ -166,7 +166,7 @@ Partial Public Class ken2kerio
             ' Rows marked "U" are always shown, and rows marked "D" only when the check box is
             ' ticked.
             If row(6) = "U" Or (CheckBox241.Checked And row(6) = "D") Then
-                DataGridView301.Rows.Add(zeile + 1, row(1), row(0), True, True, True, True, True, True, True)
+                DataGridView301.Rows.Add(zeile + 1, row(1), row(0), True, True, True, True)
 
                 ComboBox301.Items.Add("User " & zeile + 1)
             End If

@@ -363,11 +363,11 @@ Partial Public Class ken2kerio
         dtKerioUser.Columns.Add("Fullname", Type.GetType("System.String"))
         dtKerioUser.Columns.Add("MailAdr", Type.GetType("System.String"))
 
-        If KerioPrg <> "" And File.Exists(KerioPrg & "users.cfg") Then
-            Path = KerioPrg & "users.cfg"
+        If KerioPrg <> "" And File.Exists(KerioPrg & "\users.csv") Then
+            Path = KerioPrg & "\users.csv"
         Else
-            If File.Exists(Application.StartupPath & "\cfg\users.cfg") Then
-                Path = Application.StartupPath & "\cfg\users.cfg"
+            If File.Exists(Application.StartupPath & "\cfg\users.csv") Then
+                Path = Application.StartupPath & "\cfg\users.csv"
                 CfgInStore = True
             Else
                 Path = ""
