@@ -101,4 +101,26 @@ Public Module Helpers
         Loop
     End Sub
 
+    ''' <summary>
+    ''' Runs action and then processes messages until done returns True, answering every message box
+    ''' that opens meanwhile with reply; returns the boxes' texts.
+    ''' </summary>
+    Public Function Answering(reply As DialogResult, action As Action, done As Func(Of Boolean)) As List(Of String)
+        Dim texts As New List(Of String)
+        Dim timer As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   For Each box As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                       If box.GetType().Name = "MessageBoxForm" And box.Visible And box.DialogResult = DialogResult.None Then
+                                           texts.Add(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                                           box.DialogResult = reply
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+        action()
+        Pump(done)
+        timer.Dispose()
+        Return texts
+    End Function
+
 End Module
