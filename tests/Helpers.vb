@@ -49,15 +49,15 @@ Public Module Helpers
         Jobs.Add(Sub()
                      Dim old As String = Environment.CurrentDirectory
                      Environment.CurrentDirectory = folder
-                     ' What the programs write beside themselves (log, cfg) is left from no earlier test.
-                     For Each beside As String In {"log", "cfg"}
-                         If Directory.Exists(Path.Combine(Application.StartupPath, beside)) Then Directory.Delete(Path.Combine(Application.StartupPath, beside), True)
-                     Next
                      Try
                          body(folder)
                      Catch ex As Exception
                          failure = ex
                      Finally
+                         ' What the programs write beside themselves (log, cfg) is not left behind.
+                         For Each beside As String In {"log", "cfg"}
+                             If Directory.Exists(Path.Combine(Application.StartupPath, beside)) Then Directory.Delete(Path.Combine(Application.StartupPath, beside), True)
+                         Next
                          Global.ken2kerio.My.MyProject.Forms.License.Dispose()
                          For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                              f.Dispose()

@@ -116,7 +116,7 @@ Public Class WizardTests
 
     <Fact>
     Public Sub MigrationFillsTargetStoreAndContinuesNumberingOnSecondRun()
-        Dim log As String = Path.Combine(Application.StartupPath, "log", "ken2kerio.log")
+        Dim log As String = ""
         Dim store As String = ""
         Dim work As String = OnUiThread(Sub(w)
                                             Installed(w)
@@ -125,6 +125,7 @@ Public Class WizardTests
                                             Assert.Equal("Abgeschlossen", main.ToolStripStatusLabel1.Text)
                                             Assert.Equal(100, main.ProgressBar501.Value)
                                             Assert.True(main.Button502.Enabled)
+                                            log = File.ReadAllText(Path.Combine(Application.StartupPath, "log", "ken2kerio.log"))
                                         End Sub)
         Dim kerio As String = Path.Combine(work, "servers", "kerio")
         For Each folder As String In {"anna\Inbox", "anna\Inbox\2010", "anna\Sent Items", "anna\Drafts", "anna\projekte", "juergen\Inbox", "#public\ken! organizer\kontakte", "#public\archive\anna\entw&apw-rfe", "#public\Benutzer\Gelöscht1\Inbox"}
@@ -136,8 +137,8 @@ Public Class WizardTests
         Assert.Contains("Content-Type: text/vcard", contact)
         Assert.Contains("NOTE:Erika Mustermann\nerika@example.org", contact)
         Assert.Contains("T1", File.ReadAllLines(store & "\#public\ken! organizer\kontakte\status.fld"))
-        Assert.Contains("""Contact""", File.ReadAllText(log))
-        Assert.Contains("anna\Inbox\2010\#msgs\00000001.eml", File.ReadAllText(log))
+        Assert.Contains("""Contact""", log)
+        Assert.Contains("anna\Inbox\2010\#msgs\00000001.eml", log)
         Assert.Contains("<variable name=""Fullname"">Jürgen Müller</variable>", File.ReadAllText(Path.Combine(kerio, "users.cfg")))
         Assert.True(File.Exists(Path.Combine(kerio, "users_v1.cfg")))
         Assert.True(File.Exists(Path.Combine(kerio, "mailserver_v1.cfg")))

@@ -1,7 +1,8 @@
 ' Stand-in installations of the two mail servers, host programs that are not rebuilt here: copies
 ' stubs/servers (the source server's ken.cfg and mail folder, the target server's mailserver.cfg,
 ' users.cfg and store) into a scratch folder and writes their registry keys and services, running,
-' under MONO_REGISTRY_PATH. Usage: mono Setup.exe FOLDER
+' under MONO_REGISTRY_PATH, and registers the WordPad stand-in (a copy of stubs/viewers/notepad)
+' under HKEY_CLASSES_ROOT as Windows does. Usage: mono Setup.exe FOLDER
 Imports System.IO
 Imports Microsoft.Win32
 
@@ -30,6 +31,12 @@ Public Module Setup
         For Each name As String In {"DavidPostMan", "DavidGrabbingServer", "DavidWebBox"}
             AddService(name, root & "\david\" & name & ".exe")
         Next
+        Directory.CreateDirectory(Path.Combine(folder, "viewers"))
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "viewers", "notepad"), Path.Combine(folder, "viewers", "WORDPAD.EXE"), True)
+        Using key As RegistryKey = Registry.ClassesRoot.CreateSubKey("Wordpad.Document.1")
+            ' The program is started by this path, so it stands as this machine writes it.
+            key.SetValue("FriendlyTypeName", "@""" & Path.GetFullPath(folder) & "/viewers/WORDPAD.EXE"",-190", RegistryValueKind.ExpandString)
+        End Using
         Return root
     End Function
 
@@ -45,12 +52,12 @@ Public Module Setup
     ' Copies a folder; in the .cfg files %ROOT% becomes the installation folder.
     Private Sub CopyTree(ByVal source As String, ByVal target As String, ByVal root As String)
         Directory.CreateDirectory(target)
-        For Each file As String In Directory.GetFiles(source)
-            Dim copy As String = Path.Combine(target, Path.GetFileName(file))
-            If file.EndsWith(".cfg") Then
-                IO.File.WriteAllText(copy, IO.File.ReadAllText(file).Replace("%ROOT%", root))
+        For Each name As String In Directory.GetFiles(source)
+            Dim copy As String = Path.Combine(target, Path.GetFileName(name))
+            If name.EndsWith(".cfg") Then
+                File.WriteAllText(copy, File.ReadAllText(name).Replace("%ROOT%", root))
             Else
-                IO.File.Copy(file, copy, True)
+                File.Copy(name, copy, True)
             End If
         Next
         For Each folder As String In Directory.GetDirectories(source)
