@@ -24,6 +24,9 @@ Public Class StartTests
     Public Sub Ken2kerioFindsStandInInstallations()
         OnUiThread(Sub(work)
                        Dim root As String = Installed(work)
+                       ' The provider of an address may stand without quotes.
+                       Dim cfg As String = Path.Combine(work, "servers", "ken", "ken.cfg")
+                       File.WriteAllText(cfg, File.ReadAllText(cfg).Replace("mailaccount_mailprovider = ""Provider"";", "mailaccount_mailprovider = Provider;"))
                        Dim main = Global.ken2kerio.My.MyProject.Forms.ken2kerio
                        main.Show()
                        Assert.Equal("Autokonfiguration / KEN!4:Gefunden, Zugriff möglich. / Kerio:Gefunden", main.ToolStripStatusLabel1.Text)
@@ -32,6 +35,8 @@ Public Class StartTests
                        Assert.Equal({"firma.example", "filiale.example"}, main.ComboBox221.Items.Cast(Of String)())
                        Dim users = CType(Field(main, "dtUser"), DataTable).Rows.Cast(Of DataRow).Select(Function(r) r(1) & "/" & r(6))
                        Assert.Equal({"Anna Schmidt/U", "Jürgen Müller/U", "Gelöscht1/D"}, users)
+                       Dim grab = CType(Field(main, "dtGrab"), DataTable).Rows.Cast(Of DataRow).Select(Function(r) r(0) & ":" & r(1))
+                       Assert.Equal({"pop.provider.example:110", "pop.provider.example:995"}, grab)
                    End Sub)
     End Sub
 

@@ -111,6 +111,21 @@ Public Class WizardTests
                        Assert.Equal({False, True, True, True, True}, rows.Select(Function(r) CBool(r.Cells(1).Value)))
                        Handler(main, "Button401_Click")
                        Assert.All(rows, Sub(r) Assert.True(r.Cells(1).Value))
+
+                       ' A public folder whose name holds a user's folder name is still listed.
+                       Dim mailroot As String = Path.Combine(work, "servers", "ken", "mailroot")
+                       Directory.CreateDirectory(Path.Combine(mailroot, "kopie 4a1b2c3d-0001-0aa1"))
+                       Handler(main, "Button304_Click")
+                       Pump(Function() main.ToolStripStatusLabel1.Text = "Warte auf Start der Migration")
+                       Assert.Contains("kopie 4a1b2c3d-0001-0aa1", rows.Select(Function(r) CStr(r.Cells(0).Value)))
+
+                       ' A ticked folder that a user lacks stops the scan with its error, and the
+                       ' migration stays locked.
+                       Directory.Delete(Path.Combine(mailroot, "5b2c3d4e-0002-0bb2", "gesendete objekte"), True)
+                       Handler(main, "Button304_Click")
+                       Pump(Function() main.TabPage3.Enabled)
+                       Assert.Equal("Fehler beim Lesen der Ordner", main.ToolStripStatusLabel1.Text)
+                       Assert.False(main.Button404.Enabled)
                    End Sub)
     End Sub
 
@@ -120,6 +135,10 @@ Public Class WizardTests
         Dim store As String = ""
         Dim work As String = OnUiThread(Sub(w)
                                             Installed(w)
+                                            ' An organizer item whose attachment is no base64 is logged and the run goes on.
+                                            Dim kontakte As String = Path.Combine(w, "servers", "ken", "mailroot", "ken! organizer", "kontakte")
+                                            Directory.CreateDirectory(Path.Combine(kontakte, "privat"))
+                                            File.WriteAllText(Path.Combine(kontakte, "privat", "00000001.m"), File.ReadAllText(Path.Combine(kontakte, "00000001.m")).Replace("AQIB", "#"))
                                             Dim main = Wizard()
                                             store = Migrate(main, True, False)
                                             Assert.Equal("Abgeschlossen", main.ToolStripStatusLabel1.Text)
@@ -137,6 +156,8 @@ Public Class WizardTests
         Assert.Contains("Content-Type: text/vcard", contact)
         Assert.Contains("NOTE:Erika Mustermann\nerika@example.org", contact)
         Assert.Contains("T1", File.ReadAllLines(store & "\#public\ken! organizer\kontakte\status.fld"))
+        Assert.Contains("NOTE:" & vbCrLf & "END:VCARD", File.ReadAllText(store & "\#public\ken! organizer\kontakte\privat\#msgs\00000001.eml"))
+        Assert.Contains("""Fehler im Objekt""", log)
         Assert.Contains("""Contact""", log)
         Assert.Contains("anna\Inbox\2010\#msgs\00000001.eml", log)
         Assert.Contains("<variable name=""Fullname"">Jürgen Müller</variable>", File.ReadAllText(Path.Combine(kerio, "users.cfg")))

@@ -170,13 +170,19 @@ Partial Public Class ken2kerio
                                 '
                                 If InStr(mailobjekt, ".item") <> 0 Then
                                     ' +9 skips ".item" and the four characters after it. -3 drops
-                                    ' the two characters before the "--AVM_Mime" boundary. Without
-                                    ' that boundary Mid gets a negative length and throws, and
-                                    ' nothing in this method catches it.
-                                    base64 = Mid(mailobjekt, InStr(mailobjekt, ".item") + 9)
-                                    base64 = Mid(base64, 1, InStr(base64, "--AVM_Mime") - 3)
-                                    z = Convert.FromBase64String(base64)
-                                    base64 = Encoding.Default.GetString(z)
+                                    ' the two characters before the "--AVM_Mime" boundary. An item
+                                    ' without that boundary or with no valid base64 is logged as an
+                                    ' error and written without its fields.
+                                    Try
+                                        base64 = Mid(mailobjekt, InStr(mailobjekt, ".item") + 9)
+                                        base64 = Mid(base64, 1, InStr(base64, "--AVM_Mime") - 3)
+                                        z = Convert.FromBase64String(base64)
+                                        base64 = Encoding.Default.GetString(z)
+                                    Catch ex As Exception
+                                        WriteLine(1, "Fehler im Objekt", Fehlermeldung(ex.ToString), dbFile.FullName)
+                                        fehler = fehler + 1
+                                        base64 = ""
+                                    End Try
                                     ' Every branch below opens filen for output again, so the file
                                     ' ends up holding what that branch writes.
                                     KENitem(base64, filen)
@@ -261,10 +267,16 @@ Partial Public Class ken2kerio
                                 '
                                 If LCase(fromuser).StartsWith("ken! organizer\kontakte") Then
                                     If InStr(mailobjekt, ".item") <> 0 Then
-                                        base64 = Mid(mailobjekt, InStr(mailobjekt, ".item") + 9)
-                                        base64 = Mid(base64, 1, InStr(base64, "--AVM_Mime") - 3)
-                                        z = Convert.FromBase64String(base64)
-                                        base64 = Encoding.Default.GetString(z)
+                                        Try
+                                            base64 = Mid(mailobjekt, InStr(mailobjekt, ".item") + 9)
+                                            base64 = Mid(base64, 1, InStr(base64, "--AVM_Mime") - 3)
+                                            z = Convert.FromBase64String(base64)
+                                            base64 = Encoding.Default.GetString(z)
+                                        Catch ex As Exception
+                                            WriteLine(1, "Fehler im Objekt", Fehlermeldung(ex.ToString), dbFile.FullName)
+                                            fehler = fehler + 1
+                                            base64 = ""
+                                        End Try
                                         betreff = KenContact(base64)
                                     Else
                                         betreff = ""

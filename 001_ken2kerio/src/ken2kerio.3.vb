@@ -111,6 +111,15 @@ Partial Public Class ken2kerio
 
     End Sub
     Private Sub bgwScan_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgwScan.RunWorkerCompleted
+        ' A folder that could not be read stops the scan: the error is shown, the user selection
+        ' opens again and the migration stays locked.
+        If e.Error IsNot Nothing Then
+            TabPage3.Enabled = True
+            Button404.Enabled = False
+            ToolStripStatusLabel1.Text = "Fehler beim Lesen der Ordner"
+            ToolStripStatusLabel2.Text = e.Error.Message
+            Exit Sub
+        End If
         Select Case Scanwahl
             Case "dirs"
                 If Debug Then dtArchive.WriteXml(".\log\kenArchiv.xml")
@@ -202,8 +211,9 @@ Partial Public Class ken2kerio
                     Next
                 End If
             Else
+                ' A path in a user's own folder is no public folder.
                 For Each x In dtUser.Rows
-                    If InStr(dtPath, x(0)) Then
+                    If InStr(dtPath & "\", KenMail & "\" & x(0) & "\") = 1 Then
                         dtPath = ""
                         Exit For
                     End If

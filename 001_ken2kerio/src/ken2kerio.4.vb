@@ -315,7 +315,12 @@ assignJob:
         ' The migration runs on the UI thread here, so Refresh paints the labels before the form
         ' blocks.
         Me.Refresh()
-        MigrationJob()
+        Try
+            MigrationJob()
+        Finally
+            ' The log (file number 1) is closed even when the job stops on an error.
+            FileClose(1)
+        End Try
         MigrationEnd()
 
     End Sub
@@ -325,7 +330,11 @@ assignJob:
     Private Sub bgwMigrate_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) _
         Handles bgwMigrate.DoWork
 
-        MigrationJob()
+        Try
+            MigrationJob()
+        Finally
+            FileClose(1)
+        End Try
 
     End Sub
 
@@ -341,6 +350,13 @@ assignJob:
     Private Sub bgwMigrate_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) _
         Handles bgwMigrate.RunWorkerCompleted
 
+        ' An error in the worker is reported instead of the completion.
+        If e.Error IsNot Nothing Then
+            RichTextBox501.Text = RichTextBox501.Text & "Fehler bei der Migration: " & Fehlermeldung(e.Error.Message) & vbLf
+            ToolStripStatusLabel1.Text = "Abbruch mit Fehler"
+            Button502.Enabled = True
+            Exit Sub
+        End If
         MigrationEnd()
 
     End Sub

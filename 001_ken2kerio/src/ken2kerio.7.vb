@@ -289,7 +289,7 @@ Partial Public Class ken2kerio
                             txtSMTPServer = Mid(txtLine, 1, InStr(txtLine, ";") - 1)
                         Else
                             If InStr(LCase(txtLine), "mailaccount_mailprovider = ") Then
-                                txtLine = Mid(txtLine, InStr(LCase(txtLine), "mailaccount_mailprovider = ") + 28)
+                                txtLine = Mid(txtLine, InStr(LCase(txtLine), "mailaccount_mailprovider = ") + 27)
                                 txtSMTPPort = Mid(txtLine, 1, InStr(txtLine, ";") - 1)
                             Else
                                 If InStr(LCase(txtLine), "mailaccount_pop_name = ") Then

@@ -168,12 +168,13 @@ Partial Public Class ken2kerio
 
                 FileClose(1)
             Catch ex As Exception
-
+                FileClose(1)
+                Zeile = ""
             End Try
 
         End If
 
-        ' This is empty when neither config file exists.
+        ' This is empty when neither config file exists or it cannot be read.
         ReadKerioCfg = Zeile
 
     End Function
@@ -440,6 +441,7 @@ Partial Public Class ken2kerio
                 scanError = True
             End If
         Catch ex As Exception
+            FileClose(1)
             scanError = True
         End Try
 

@@ -21,10 +21,10 @@ Partial Public Class ken2kerio
         Try
             If KerioPrg <> "" And File.Exists(KerioPrg & "\users.cfg") Then
                 strFile = KerioPrg & "\users.cfg"
+                ' Write-access probe: rename to a "!"-prefixed name, append an empty line, rename
+                ' back. Any failure falls back to the local copy under cfg.
+                Dim tmpFile As String = Path.Combine(Path.GetDirectoryName(strFile), "!" & Path.GetFileName(strFile))
                 Try
-                    ' Write-access probe: rename to a "!"-prefixed name, append an empty line,
-                    ' rename back. Any failure falls back to the local copy under cfg.
-                    Dim tmpFile As String = Path.Combine(Path.GetDirectoryName(strFile), "!" & Path.GetFileName(strFile))
                     Rename(strFile, tmpFile)
                     FileOpen(2, tmpFile, OpenMode.Append)
                     PrintLine(2, "")
@@ -32,6 +32,9 @@ Partial Public Class ken2kerio
                     Rename(tmpFile, strFile)
                     GoTo Schreiben
                 Catch ex As Exception
+                    ' A probe that failed after the rename gives the server file its name back.
+                    FileClose(2)
+                    If File.Exists(tmpFile) Then Rename(tmpFile, strFile)
                     ' An existing local copy is kept and not overwritten by the server file.
                     If Not File.Exists(Application.StartupPath & "\cfg\users.cfg") Then
                         File.Copy(strFile, Application.StartupPath & "\cfg\users.cfg")
@@ -86,8 +89,8 @@ Schreiben:
                     PrintLine(2, "    <variable name=""Fullname"">" & Text2UTF8(row(1)) & "</variable>")
                     PrintLine(2, "    <variable name=""Description"">KEN! User: " & Text2UTF8(row(2)) & ", " + row(0) + "</variable>")
                     PrintLine(2, "  </listitem>")
+                    dtKerioUser.Rows.Add(UserName, Domain, row(1))
                 End If
-                dtKerioUser.Rows.Add(UserName, Domain, row(1))
 
                 i = i + 1
                 ' i starts at 1, so in test mode the loop stops after the first row, whether or
@@ -110,6 +113,7 @@ MadeabreakNieMehrDieseScheis:
 
             FileClose(2)
         Catch ex As Exception
+            FileClose(2)
             RichTextBox501.Text = RichTextBox501.Text & "Fehler beim Speichern der Kerio Benutzerkonfiguration. Zugriffsrechte?" & vbLf
         End Try
     End Sub
@@ -174,6 +178,7 @@ MadeabreakNieMehrDieseScheis:
             Next
             FileClose(2)
         Catch ex As Exception
+            FileClose(2)
             RichTextBox501.Text = RichTextBox501.Text & "Fehler beim Speichern der Kerio Konfiguration. Zugriffsrechte?" & vbLf
         End Try
     End Sub

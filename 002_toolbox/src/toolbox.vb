@@ -119,6 +119,7 @@ Public Class toolbox
                 'Dienst DavPostMan
                 regKey = My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\DavidPostMan")
                 DavPMPath = CType(regKey.GetValue("ImagePath", ""), String)
+                regKey.Close()
                 If (DavPMPath <> "") Then
                     DavidPM = True
                 End If
@@ -128,6 +129,7 @@ Public Class toolbox
                 'Dienst DavGrabbingServer
                 regKey = My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\DavidGrabbingServer")
                 DavGSPath = CType(regKey.GetValue("ImagePath", ""), String)
+                regKey.Close()
                 If (DavGSPath <> "") Then
                     DavidGS = True
                 End If
@@ -137,6 +139,7 @@ Public Class toolbox
                 'Dienst DavWebBox
                 regKey = My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\DavidWebBox")
                 DavWBPath = CType(regKey.GetValue("ImagePath", ""), String)
+                regKey.Close()
                 If (DavWBPath <> "") Then
                     DavidWB = True
                 End If
@@ -147,6 +150,7 @@ Public Class toolbox
                 'Dienst KEN Service
                 regKey = My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\KEN Service")
                 KenSrvPath = CType(regKey.GetValue("ImagePath", ""), String)
+                regKey.Close()
                 If (KenSrvPath <> "") Then
                     KenSrv = True
                 End If
@@ -157,6 +161,7 @@ Public Class toolbox
             'Dienst KerioMailserver
             regKey = My.Computer.Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\KerioMailserver")
             MNsPath = CType(regKey.GetValue("ImagePath", ""), String)
+            regKey.Close()
             If (MNsPath <> "") And (MNsPath.EndsWith("\mailserver.exe""")) Then
                 ' The path is cut by length. With a quoted ImagePath such as
                 ' "C:\Prog\Mail\mailserver.exe" and its closing quote, 16 characters are removed.
@@ -373,14 +378,15 @@ Public Class toolbox
                 End If
 
             Catch ex As Exception
-
+                FileClose(1)
+                tmpLine = ""
             End Try
         End If
         ReadKerioCfg = tmpLine
     End Function
 
     Private Function Version() As String
-        Dim fvi As FileVersionInfo = FileVersionInfo.GetVersionInfo(".\toolbox.exe")
+        Dim fvi As FileVersionInfo = FileVersionInfo.GetVersionInfo(Application.ExecutablePath)
         Dim tmpVers As String = Me.ProductVersion
         If Strings.Right(tmpVers, 2) = ".0" Then
             tmpVers = Mid$(tmpVers, 1, Len(tmpVers) - 2)
@@ -506,6 +512,7 @@ Public Class toolbox
             ' Runs only when Stop did not throw.
             SetRights()
         Catch
+            MsgBox("Beim Anhalten des Kerio Connect Servers ist ein Fehler aufgetreten!", MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
@@ -605,7 +612,10 @@ Public Class toolbox
             End If
 
         Catch ex As Exception
-
+            ' The user is told of a failed swap, and a renamed file gets its name back.
+            MsgBox("Beim Tausch der Konfigurationsdateien ist ein Fehler aufgetreten!", MsgBoxStyle.Exclamation)
+            If Not File.Exists(KerioPrg & "\mailserver.cfg") And File.Exists(KerioPrg & "\mailserver.cfg.old") Then Rename(KerioPrg & "\mailserver.cfg.old", KerioPrg & "\mailserver.cfg")
+            If Not File.Exists(KerioPrg & "\users.cfg") And File.Exists(KerioPrg & "\users.cfg.old") Then Rename(KerioPrg & "\users.cfg.old", KerioPrg & "\users.cfg")
         End Try
 
 
