@@ -154,7 +154,7 @@ Partial Public Class ken2kerio
     End Sub
 
 
-    Private Sub CheckBox221_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox231.CheckedChanged
+    Private Sub CheckBox231_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox231.CheckedChanged
         If CheckBox231.Checked = True Then
             GlobalPublic = True
         Else

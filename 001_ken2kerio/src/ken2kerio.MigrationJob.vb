@@ -20,7 +20,7 @@ Partial Public Class ken2kerio
         Dim letzterKombiinterneid As Integer, typ As String, subfolder As String
         Dim root As String, content As String, betreff As String
         Dim r As Integer, letzterEintrag As Integer, header As String
-        Dim headerID As Date, headerTime As Integer, header2 As Date, header3 As String
+        Dim epoch As Date, headerTime As Integer, creationTime As Date, benutzerFolder As String
         Dim anzahl As Integer
         Dim dbInfo As System.IO.DirectoryInfo, dbFiles() As System.IO.FileInfo, dbFile As System.IO.FileInfo
         Dim s As Object
@@ -47,21 +47,21 @@ Partial Public Class ken2kerio
                     ' trailing backslash. The search is lowercase, but the cut is taken from root
                     ' as written. Example: "#public\benutzer\anna\kontakte" gives
                     ' "#public\benutzer".
-                    header3 = Mid(root, 1, InStr(LCase(root), "#public\benutzer\") + 15)
+                    benutzerFolder = Mid(root, 1, InStr(LCase(root), "#public\benutzer\") + 15)
                     ' #public\benutzer\user\ - Existenz prüfen
-                    If Not Directory.Exists(KerioMail & "\mail\" & header3 & "\#msgs") Then
+                    If Not Directory.Exists(KerioMail & "\mail\" & benutzerFolder & "\#msgs") Then
                         ' wenn nicht neu anlegen
-                        Directory.CreateDirectory(KerioMail & "\mail\" & header3 & "\#assoc")
-                        Directory.CreateDirectory(KerioMail & "\mail\" & header3 & "\#msgs")
+                        Directory.CreateDirectory(KerioMail & "\mail\" & benutzerFolder & "\#assoc")
+                        Directory.CreateDirectory(KerioMail & "\mail\" & benutzerFolder & "\#msgs")
                         ' A new parent folder gets the same status layout as an empty folder: type
                         ' T0, a new GUID, a V timestamp, first id 1, zero items and class
                         ' IPF.Note.
-                        FileOpen(2, KerioMail & "\mail\" & header3 & "\status.fld", OpenMode.Output)
+                        FileOpen(2, KerioMail & "\mail\" & benutzerFolder & "\status.fld", OpenMode.Output)
                         PrintLine(2, "T0")
                         PrintLine(2, Guid.NewGuid.ToString)
-                        header2 = IO.Directory.GetCreationTime(KerioMail & "\mail\" & header3).ToUniversalTime
-                        headerID = New DateTime(1970, 1, 1, 0, 0, 0)
-                        headerTime = (header2 - headerID).TotalSeconds
+                        creationTime = IO.Directory.GetCreationTime(KerioMail & "\mail\" & benutzerFolder).ToUniversalTime
+                        epoch = New DateTime(1970, 1, 1, 0, 0, 0)
+                        headerTime = (creationTime - epoch).TotalSeconds
                         ' V is the folder's creation time in seconds since 1970 UTC, written as 8
                         ' lowercase hex digits. Example: 1,000,000,000 seconds gives "V3b9aca00".
                         PrintLine(2, "V" & Microsoft.VisualBasic.Right("00000000" & Convert.ToString(headerTime, 16), 8))
@@ -71,13 +71,13 @@ Partial Public Class ken2kerio
                         FileClose(2)
                     End If
                     ' user\subfolder - Existenz prüfen
-                    subfolder = Mid(root, Len(header3) + 2)
+                    subfolder = Mid(root, Len(benutzerFolder) + 2)
                     ' Only the first segment below the benutzer folder is created here. The
                     ' example root yields "#public\benutzer\anna".
                     If InStr(subfolder, "\") <> 0 Then
                         subfolder = Mid(subfolder, 1, InStr(subfolder, "\") - 1)
                     End If
-                    subfolder = header3 & "\" & subfolder
+                    subfolder = benutzerFolder & "\" & subfolder
                     If Not Directory.Exists(KerioMail & "\mail\" & subfolder & "\#msgs") Then
                         ' wenn nicht neu anlegen
                         Directory.CreateDirectory(KerioMail & "\mail\" & subfolder & "\#assoc")
@@ -85,9 +85,9 @@ Partial Public Class ken2kerio
                         FileOpen(2, KerioMail & "\mail\" & subfolder & "\status.fld", OpenMode.Output)
                         PrintLine(2, "T0")
                         PrintLine(2, Guid.NewGuid.ToString)
-                        header2 = IO.Directory.GetCreationTime(KerioMail & "\mail\" & subfolder).ToUniversalTime
-                        headerID = New DateTime(1970, 1, 1, 0, 0, 0)
-                        headerTime = (header2 - headerID).TotalSeconds
+                        creationTime = IO.Directory.GetCreationTime(KerioMail & "\mail\" & subfolder).ToUniversalTime
+                        epoch = New DateTime(1970, 1, 1, 0, 0, 0)
+                        headerTime = (creationTime - epoch).TotalSeconds
                         PrintLine(2, "V" & Microsoft.VisualBasic.Right("00000000" & Convert.ToString(headerTime, 16), 8))
                         PrintLine(2, "U00000001")
                         PrintLine(2, "M0")
@@ -347,9 +347,9 @@ Partial Public Class ken2kerio
                             PrintLine(2, "T0")
                         End If
                         PrintLine(2, Guid.NewGuid.ToString)
-                        header2 = IO.Directory.GetCreationTime(KerioMail & "\mail\" & root).ToUniversalTime
-                        headerID = New DateTime(1970, 1, 1, 0, 0, 0)
-                        headerTime = (header2 - headerID).TotalSeconds
+                        creationTime = IO.Directory.GetCreationTime(KerioMail & "\mail\" & root).ToUniversalTime
+                        epoch = New DateTime(1970, 1, 1, 0, 0, 0)
+                        headerTime = (creationTime - epoch).TotalSeconds
                         PrintLine(2, "V" & Microsoft.VisualBasic.Right("00000000" & Convert.ToString(headerTime, 16), 8))
                         ' U is the next free id and M the new item count. Example: start id 1,
                         ' count 0 and three files give U00000004 and M3.

@@ -458,9 +458,9 @@ Partial Public Class ken2kerio
 
                 ' The user ID comes from the user whose login name matches the address's
                 ' user_list. If none matches, the ID stays "".
-                For Each SearchHNTP As Object In dtUserlist.Rows
-                    If SearchHNTP(1) = SearchMail(4) Then
-                        txtUserID = SearchHNTP(2)
+                For Each SearchUsr As Object In dtUserlist.Rows
+                    If SearchUsr(1) = SearchMail(4) Then
+                        txtUserID = SearchUsr(2)
                         Exit For
                     End If
                 Next

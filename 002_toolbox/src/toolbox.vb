@@ -108,7 +108,7 @@ Public Class toolbox
         Dim DavGSPath As String
         Dim DavWBPath As String
         Dim KenSrvPath As String
-        Dim MNsPath As String
+        Dim KerioSrvPath As String
 
 
         Dim regKey As RegistryKey
@@ -160,29 +160,29 @@ Public Class toolbox
         Try
             'Dienst KerioMailserver
             regKey = My.Computer.Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\KerioMailserver")
-            MNsPath = CType(regKey.GetValue("ImagePath", ""), String)
+            KerioSrvPath = CType(regKey.GetValue("ImagePath", ""), String)
             regKey.Close()
-            If (MNsPath <> "") And (MNsPath.EndsWith("\mailserver.exe""")) Then
+            If (KerioSrvPath <> "") And (KerioSrvPath.EndsWith("\mailserver.exe""")) Then
                 ' The path is cut by length. With a quoted ImagePath such as
                 ' "C:\Prog\Mail\mailserver.exe" and its closing quote, 16 characters are removed.
                 ' The leading quote is stripped further down, which leaves C:\Prog\Mail. An
                 ' unquoted path loses 15 characters in the next check.
-                MNsPath = Mid$(MNsPath, 1, Len(MNsPath) - 16)
+                KerioSrvPath = Mid$(KerioSrvPath, 1, Len(KerioSrvPath) - 16)
             End If
-            If (MNsPath <> "") And (MNsPath.EndsWith("\mailserver.exe")) Then
-                MNsPath = Mid$(MNsPath, 1, Len(MNsPath) - 15)
+            If (KerioSrvPath <> "") And (KerioSrvPath.EndsWith("\mailserver.exe")) Then
+                KerioSrvPath = Mid$(KerioSrvPath, 1, Len(KerioSrvPath) - 15)
             End If
 
 
-            If InStr(MNsPath, """") <> 0 Then
-                MNsPath = Replace(MNsPath, """", "")
+            If InStr(KerioSrvPath, """") <> 0 Then
+                KerioSrvPath = Replace(KerioSrvPath, """", "")
             End If
 
             'Pfade evtl.anpassen bzw. Verzeichnisse pruefen
 
-            If Directory.Exists(MNsPath) Then
+            If Directory.Exists(KerioSrvPath) Then
                 KerioConnect = True
-                KerioPrg = MNsPath
+                KerioPrg = KerioSrvPath
 
                 'Konfiguration des Kerio Connect Servers auesseres Verzeichnis
                 KerioMail = ReadKerioCfg("Directories", "StoreDir")
