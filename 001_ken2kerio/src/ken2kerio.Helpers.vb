@@ -156,7 +156,7 @@ Partial Public Class ken2kerio
         Loop
         ' The sequences above are UTF-8 as the ANSI code page shows it. Where the ANSI code page is
         ' UTF-8 itself (Mono), they are turned back, so the file holds UTF-8 all the same.
-        If System.Text.Encoding.Default.CodePage = 65001 Then destStr = System.Text.Encoding.UTF8.GetString(System.Text.Encoding.GetEncoding(1252).GetBytes(destStr))
+        If System.Text.Encoding.Default.CodePage = System.Text.Encoding.UTF8.CodePage Then destStr = System.Text.Encoding.UTF8.GetString(System.Text.Encoding.GetEncoding(1252).GetBytes(destStr))
         Return destStr
     End Function
 

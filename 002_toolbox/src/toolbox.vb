@@ -118,7 +118,7 @@ Public Class toolbox
             Try
                 'Dienst DavPostMan
                 regKey = My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\DavidPostMan")
-                DavPMPath = CType(regKey.GetValue("ImagePath", ""), String)
+                DavPMPath = regKey.GetValue("ImagePath", "")
                 regKey.Close()
                 If (DavPMPath <> "") Then
                     DavidPM = True
@@ -128,7 +128,7 @@ Public Class toolbox
             Try
                 'Dienst DavGrabbingServer
                 regKey = My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\DavidGrabbingServer")
-                DavGSPath = CType(regKey.GetValue("ImagePath", ""), String)
+                DavGSPath = regKey.GetValue("ImagePath", "")
                 regKey.Close()
                 If (DavGSPath <> "") Then
                     DavidGS = True
@@ -138,7 +138,7 @@ Public Class toolbox
             Try
                 'Dienst DavWebBox
                 regKey = My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\DavidWebBox")
-                DavWBPath = CType(regKey.GetValue("ImagePath", ""), String)
+                DavWBPath = regKey.GetValue("ImagePath", "")
                 regKey.Close()
                 If (DavWBPath <> "") Then
                     DavidWB = True
@@ -149,7 +149,7 @@ Public Class toolbox
             Try
                 'Dienst KEN Service
                 regKey = My.Computer.Registry.LocalMachine.OpenSubKey("SYSTEM\CurrentControlSet\Services\KEN Service")
-                KenSrvPath = CType(regKey.GetValue("ImagePath", ""), String)
+                KenSrvPath = regKey.GetValue("ImagePath", "")
                 regKey.Close()
                 If (KenSrvPath <> "") Then
                     KenSrv = True
@@ -160,7 +160,7 @@ Public Class toolbox
         Try
             'Dienst KerioMailserver
             regKey = My.Computer.Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\KerioMailserver")
-            KerioSrvPath = CType(regKey.GetValue("ImagePath", ""), String)
+            KerioSrvPath = regKey.GetValue("ImagePath", "")
             regKey.Close()
             If (KerioSrvPath <> "") And (KerioSrvPath.EndsWith("\mailserver.exe""")) Then
                 ' The path is cut by length. With a quoted ImagePath such as
@@ -646,8 +646,7 @@ Public Class toolbox
     End Sub
 
     Private Sub Button106_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button106.Click
-        Dim AboutText = ""
-        AboutText = Me.ProductName & " " & Version() & vbLf
+        Dim AboutText = Me.ProductName & " " & Version() & vbLf
         AboutText = AboutText & "(C) 2012-14 by Beispiel Systemhaus" & vbLf
         AboutText = AboutText & "Erika Musterfrau" & vbLf
         AboutText = AboutText & vbLf
